@@ -1,0 +1,182 @@
+Imports System.Net
+Imports System.Text
+Imports System.Text.RegularExpressions
+Imports App.Support
+
+Namespace Updater
+Partial Class MainForm
+
+    ''' <summary>
+    ''' Only one of these source flags is set at a time. It records which unit box holds the value
+    ''' the user entered.
+    ''' </summary>
+    Private _isLoaded As Boolean = False
+    Private _manifestLoaded As Boolean = False
+    Private _latestVersion As String
+    Private _latestDate As String
+    Private _latestNotes As String
+    Private _changelog As String
+    Private _byteSource As Boolean = False
+    Private _kilobyteSource As Boolean = False
+    Private _megabyteSource As Boolean = False
+    Private _gigabyteSource As Boolean = False
+    Private _terabyteSource As Boolean = False
+    Private _petabyteSource As Boolean = False
+
+    ''' <summary>
+    ''' The Load and Shown handlers are attached here rather than through Handles clauses.
+    ''' </summary>
+    Public Sub New()
+        InitializeComponent()
+        AddHandler Load, AddressOf MainForm_Load
+        AddHandler Shown, AddressOf MainForm_Shown
+    End Sub
+
+    ''' <summary>
+    ''' Clears every other source flag so the petabyte box is the only source.
+    ''' </summary>
+    Private Sub ButtonPetabytePaste_Click(sender As Object, e As EventArgs)
+        _byteSource = False
+        _kilobyteSource = False
+        _megabyteSource = False
+        _gigabyteSource = False
+        _terabyteSource = False
+        _petabyteSource = True
+        ' The flags are set before the text changes, so the source is already marked when the box
+        ' updates.
+        TextBox6.Text = Clipboard.GetText()
+    End Sub
+
+    ''' <summary>
+    ''' MouseEnter and MouseHover both swap the picture for its button, so either event shows it.
+    ''' </summary>
+    Private Sub PictureBoxUpdate_MouseEnter(sender As Object, e As EventArgs)
+        PictureBoxUpdate.Visible = False
+        ButtonUpdate.Visible = True
+    End Sub
+
+    Private Sub PictureBoxUpdate_MouseHover(sender As Object, e As EventArgs)
+        PictureBoxUpdate.Visible = False
+        ButtonUpdate.Visible = True
+    End Sub
+
+    ''' <summary>
+    ''' MouseLeave and Leave both swap back, covering pointer exit and focus loss.
+    ''' </summary>
+    Private Sub ButtonUpdate_MouseLeave(sender As Object, e As EventArgs)
+        PictureBoxUpdate.Visible = True
+        ButtonUpdate.Visible = False
+    End Sub
+
+    Private Sub ButtonUpdate_Leave(sender As Object, e As EventArgs)
+        PictureBoxUpdate.Visible = True
+        ButtonUpdate.Visible = False
+    End Sub
+
+    Private Sub PictureBoxAbout_MouseEnter(sender As Object, e As EventArgs)
+        PictureBoxAbout.Visible = False
+        ButtonAbout.Visible = True
+    End Sub
+
+    Private Sub PictureBoxAbout_MouseHover(sender As Object, e As EventArgs)
+        PictureBoxAbout.Visible = False
+        ButtonAbout.Visible = True
+    End Sub
+
+    Private Sub ButtonAbout_MouseLeave(sender As Object, e As EventArgs)
+        PictureBoxAbout.Visible = True
+        ButtonAbout.Visible = False
+    End Sub
+
+    Private Sub ButtonAbout_Leave(sender As Object, e As EventArgs)
+        PictureBoxAbout.Visible = True
+        ButtonAbout.Visible = False
+    End Sub
+
+    ''' <summary>
+    ''' Fills the product name and version into the about text from the resource.
+    ''' </summary>
+    Private Sub ButtonAbout_Click(sender As Object, e As EventArgs)
+        Dim message As String = My.Resources.AboutInformation
+        message = message.Replace("", Application.ProductName)
+        message = message.Replace("", Application.ProductVersion)
+        MessageBox.Show(message, "" & Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+    End Sub
+
+    ''' <summary>
+    ''' Downloads the online manifest, reads its fields, then compares its version with the running
+    ''' one.
+    ''' </summary>
+    Private Sub ButtonUpdate_Click(sender As Object, e As EventArgs)
+        Try
+            Dim client As New WebClient()
+            ' A Nothing proxy makes WebClient skip the system proxy settings.
+            client.Proxy = Nothing
+            client.Encoding = Encoding.UTF8
+            Dim manifest As String = client.DownloadString("" & Helpers.ResolveFileName(AppPaths.Constants._manifestFile))
+            Dim productMatch As Match = Regex.Match(manifest, "")
+            Dim versionMatch As Match = Regex.Match(manifest, "")
+            Dim dateMatch As Match = Regex.Match(manifest, "")
+            Dim notesMatch As Match = Regex.Match(manifest, "" & My.Resources.CultureInfo & "")
+            Dim changelogMatch As Match = Regex.Match(manifest, "")
+            If productMatch.Success Then
+                ' The manifest counts as loaded only when its product field matches. Missing
+                ' optional fields become blank.
+                If Helpers.CleanValue(productMatch.Groups(1).Value) = "" Then
+                    If versionMatch.Success Then
+                        _latestVersion = Helpers.CleanValue(versionMatch.Groups(1).Value)
+                    Else
+                        _latestVersion = ""
+                    End If
+                    If dateMatch.Success Then
+                        _latestDate = Helpers.CleanValue(dateMatch.Groups(1).Value)
+                    Else
+                        _latestDate = ""
+                    End If
+                    If notesMatch.Success Then
+                        _latestNotes = Helpers.CleanValue(notesMatch.Groups(1).Value)
+                    Else
+                        _latestNotes = ""
+                    End If
+                    If changelogMatch.Success Then
+                        If Helpers.CleanValue(changelogMatch.Groups(1).Value) = "" Then
+                            _changelog = ""
+                        Else
+                            _changelog = "" & Helpers.CleanValue(changelogMatch.Groups(1).Value) & ""
+                        End If
+                    Else
+                        _changelog = ""
+                    End If
+                    _manifestLoaded = True
+                Else
+                    _manifestLoaded = False
+                End If
+            Else
+                _manifestLoaded = False
+            End If
+        Catch ex As Exception
+            _manifestLoaded = False
+        End Try
+        If _manifestLoaded Then
+            ' Version compares each part as a number, so 1.10.0 is newer than 1.9.0.
+            Dim latest As New Version(_latestVersion)
+            Dim current As New Version(Application.ProductVersion)
+            If latest = current Then
+                MessageBox.Show(My.Resources.NoUpdateAvailable, "" & Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+            ElseIf latest > current Then
+                Dim result As DialogResult
+                result = MessageBox.Show(My.Resources.NewUpdateAvailable, "" & Application.ProductName, MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+                If result = DialogResult.Yes Then
+                    ' The download starts on the worker only after the user answers Yes.
+                    BackgroundWorkerUpdate.RunWorkerAsync()
+                End If
+            ElseIf latest < current Then
+                MessageBox.Show(My.Resources.NoUpdateAvailable, "" & Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+            End If
+        Else
+            MessageBox.Show(My.Resources.UpdateServerUnavailableString, "" & Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+        End If
+    End Sub
+
+End Class
+End Namespace
