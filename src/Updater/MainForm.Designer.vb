@@ -38,5 +38,42 @@ Partial Class MainForm
     Friend WithEvents ButtonPetabyteCopy As System.Windows.Forms.Button
     Friend WithEvents TextBox6 As System.Windows.Forms.TextBox
     Friend WithEvents BackgroundWorkerDownloadWebManifest As System.ComponentModel.BackgroundWorker
+
+    Protected Overrides Sub Dispose(disposing As Boolean)
+        If disposing AndAlso components IsNot Nothing Then components.Dispose()
+        MyBase.Dispose(disposing)
+    End Sub
+
+    Private Sub InitializeComponent()
+        components = New System.ComponentModel.Container()
+        ToolTip1 = New ToolTip(components)
+        Timer1 = New Timer(components)
+        BackgroundWorkerUpdate = New System.ComponentModel.BackgroundWorker()
+        BackgroundWorkerDownloadWebManifest = New System.ComponentModel.BackgroundWorker()
+        GroupBox1 = NewUnit("Byte", 0, TextBox1, ButtonByteCopy, ButtonBytePaste)
+        GroupBox2 = NewUnit("Kilobyte", 1, TextBox2, ButtonKilobyteCopy, ButtonKilobytePaste)
+        GroupBox3 = NewUnit("Megabyte", 2, TextBox3, ButtonMegabyteCopy, ButtonMegabytePaste)
+        GroupBox4 = NewUnit("Gigabyte", 3, TextBox4, ButtonGigabyteCopy, ButtonGigabytePaste)
+        GroupBox5 = NewUnit("Terabyte", 4, TextBox5, ButtonTerabyteCopy, ButtonTerabytePaste)
+        GroupBox6 = NewUnit("Petabyte", 5, TextBox6, ButtonPetabyteCopy, ButtonPetabytePaste)
+        PictureBox1 = New PictureBox() With {.Bounds = New Rectangle(318, 12, 90, 90)}
+        PictureBoxUpdate = New PictureBox() With {.Bounds = New Rectangle(318, 114, 90, 40), .BorderStyle = BorderStyle.FixedSingle}
+        ButtonUpdate = New Button() With {.Bounds = PictureBoxUpdate.Bounds, .Text = "Update", .Visible = False}
+        PictureBoxAbout = New PictureBox() With {.Bounds = New Rectangle(318, 166, 90, 40), .BorderStyle = BorderStyle.FixedSingle}
+        ButtonAbout = New Button() With {.Bounds = PictureBoxAbout.Bounds, .Text = "About", .Visible = False}
+        ToolTip1.SetToolTip(PictureBoxUpdate, "Check for updates")
+        ToolTip1.SetToolTip(PictureBoxAbout, "About")
+        ClientSize = New Size(420, 348)
+        Controls.AddRange({GroupBox1, GroupBox2, GroupBox3, GroupBox4, GroupBox5, GroupBox6, PictureBox1, PictureBoxUpdate, ButtonUpdate, PictureBoxAbout, ButtonAbout})
+    End Sub
+
+    Private Function NewUnit(title As String, row As Integer, ByRef box As TextBox, ByRef copy As Button, ByRef paste As Button) As GroupBox
+        box = New TextBox() With {.Bounds = New Rectangle(6, 19, 150, 20)}
+        copy = New Button() With {.Bounds = New Rectangle(162, 17, 60, 23), .Text = "Copy"}
+        paste = New Button() With {.Bounds = New Rectangle(228, 17, 60, 23), .Text = "Paste"}
+        Dim group As New GroupBox() With {.Bounds = New Rectangle(12, 12 + 56 * row, 294, 50), .Text = title}
+        group.Controls.AddRange({box, copy, paste})
+        Return group
+    End Function
 End Class
 End Namespace

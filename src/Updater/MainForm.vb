@@ -32,10 +32,17 @@ Partial Class MainForm
         AddHandler Shown, AddressOf MainForm_Shown
     End Sub
 
+    Private Sub MainForm_Load(sender As Object, e As EventArgs)
+        _isLoaded = True
+    End Sub
+
+    Private Sub MainForm_Shown(sender As Object, e As EventArgs)
+    End Sub
+
     ''' <summary>
     ''' Clears every other source flag so the petabyte box is the only source.
     ''' </summary>
-    Private Sub ButtonPetabytePaste_Click(sender As Object, e As EventArgs)
+    Private Sub ButtonPetabytePaste_Click(sender As Object, e As EventArgs) Handles ButtonPetabytePaste.Click
         _byteSource = False
         _kilobyteSource = False
         _megabyteSource = False
@@ -50,12 +57,12 @@ Partial Class MainForm
     ''' <summary>
     ''' MouseEnter and MouseHover both swap the picture for its button, so either event shows it.
     ''' </summary>
-    Private Sub PictureBoxUpdate_MouseEnter(sender As Object, e As EventArgs)
+    Private Sub PictureBoxUpdate_MouseEnter(sender As Object, e As EventArgs) Handles PictureBoxUpdate.MouseEnter
         PictureBoxUpdate.Visible = False
         ButtonUpdate.Visible = True
     End Sub
 
-    Private Sub PictureBoxUpdate_MouseHover(sender As Object, e As EventArgs)
+    Private Sub PictureBoxUpdate_MouseHover(sender As Object, e As EventArgs) Handles PictureBoxUpdate.MouseHover
         PictureBoxUpdate.Visible = False
         ButtonUpdate.Visible = True
     End Sub
@@ -63,32 +70,32 @@ Partial Class MainForm
     ''' <summary>
     ''' MouseLeave and Leave both swap back, covering pointer exit and focus loss.
     ''' </summary>
-    Private Sub ButtonUpdate_MouseLeave(sender As Object, e As EventArgs)
+    Private Sub ButtonUpdate_MouseLeave(sender As Object, e As EventArgs) Handles ButtonUpdate.MouseLeave
         PictureBoxUpdate.Visible = True
         ButtonUpdate.Visible = False
     End Sub
 
-    Private Sub ButtonUpdate_Leave(sender As Object, e As EventArgs)
+    Private Sub ButtonUpdate_Leave(sender As Object, e As EventArgs) Handles ButtonUpdate.Leave
         PictureBoxUpdate.Visible = True
         ButtonUpdate.Visible = False
     End Sub
 
-    Private Sub PictureBoxAbout_MouseEnter(sender As Object, e As EventArgs)
+    Private Sub PictureBoxAbout_MouseEnter(sender As Object, e As EventArgs) Handles PictureBoxAbout.MouseEnter
         PictureBoxAbout.Visible = False
         ButtonAbout.Visible = True
     End Sub
 
-    Private Sub PictureBoxAbout_MouseHover(sender As Object, e As EventArgs)
+    Private Sub PictureBoxAbout_MouseHover(sender As Object, e As EventArgs) Handles PictureBoxAbout.MouseHover
         PictureBoxAbout.Visible = False
         ButtonAbout.Visible = True
     End Sub
 
-    Private Sub ButtonAbout_MouseLeave(sender As Object, e As EventArgs)
+    Private Sub ButtonAbout_MouseLeave(sender As Object, e As EventArgs) Handles ButtonAbout.MouseLeave
         PictureBoxAbout.Visible = True
         ButtonAbout.Visible = False
     End Sub
 
-    Private Sub ButtonAbout_Leave(sender As Object, e As EventArgs)
+    Private Sub ButtonAbout_Leave(sender As Object, e As EventArgs) Handles ButtonAbout.Leave
         PictureBoxAbout.Visible = True
         ButtonAbout.Visible = False
     End Sub
@@ -96,10 +103,10 @@ Partial Class MainForm
     ''' <summary>
     ''' Fills the product name and version into the about text from the resource.
     ''' </summary>
-    Private Sub ButtonAbout_Click(sender As Object, e As EventArgs)
+    Private Sub ButtonAbout_Click(sender As Object, e As EventArgs) Handles ButtonAbout.Click
         Dim message As String = My.Resources.AboutInformation
-        message = message.Replace("", Application.ProductName)
-        message = message.Replace("", Application.ProductVersion)
+        message = message.Replace("%ProductName%", Application.ProductName)
+        message = message.Replace("%Version%", Application.ProductVersion)
         MessageBox.Show(message, "" & Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
     End Sub
 
@@ -107,7 +114,7 @@ Partial Class MainForm
     ''' Downloads the online manifest, reads its fields, then compares its version with the running
     ''' one.
     ''' </summary>
-    Private Sub ButtonUpdate_Click(sender As Object, e As EventArgs)
+    Private Sub ButtonUpdate_Click(sender As Object, e As EventArgs) Handles ButtonUpdate.Click
         Try
             Dim client As New WebClient()
             ' A Nothing proxy makes WebClient skip the system proxy settings.
