@@ -55,4 +55,30 @@ Public Class MainFormTests
         Assert.False(form.ButtonUpdate.Visible)
         Assert.True(form.PictureBoxUpdate.Visible)
     End Sub
+
+    <Fact>
+    Public Sub PastedAmountIsShownInEveryOtherUnit()
+        Clipboard.SetText("2")
+        Raise(form.ButtonGigabytePaste, "OnClick")
+        Assert.Equal("2147483648", form.TextBox1.Text)
+        Assert.Equal("0.001953125", form.TextBox5.Text)
+    End Sub
+
+    <Fact>
+    Public Sub TypedTextThatIsNoNumberClearsTheOtherUnits()
+        Raise(form.TextBox1, "OnKeyDown", New KeyEventArgs(Keys.D5))
+        form.TextBox1.Text = "5"
+        Assert.Equal("0.0048828125", form.TextBox2.Text)
+        form.TextBox1.Text = "x"
+        Assert.Equal("", form.TextBox2.Text)
+        Assert.Equal("", form.TextBox6.Text)
+    End Sub
+
+    <Fact>
+    Public Sub CopyPutsItsBoxTextOnClipboardAndABoxThatIsNoSourceConvertsNothing()
+        form.TextBox3.Text = "7"
+        Raise(form.ButtonMegabyteCopy, "OnClick")
+        Assert.Equal("7", Clipboard.GetText())
+        Assert.Equal("", form.TextBox1.Text)
+    End Sub
 End Class

@@ -55,6 +55,91 @@ Partial Class MainForm
     End Sub
 
     ''' <summary>
+    ''' Makes the given box the only source, as the paste handlers do before its text changes.
+    ''' </summary>
+    Private Sub MarkSource(box As Object)
+        _byteSource = box Is TextBox1
+        _kilobyteSource = box Is TextBox2
+        _megabyteSource = box Is TextBox3
+        _gigabyteSource = box Is TextBox4
+        _terabyteSource = box Is TextBox5
+        _petabyteSource = box Is TextBox6
+    End Sub
+
+    Private Sub ButtonBytePaste_Click(sender As Object, e As EventArgs) Handles ButtonBytePaste.Click
+        MarkSource(TextBox1)
+        TextBox1.Text = Clipboard.GetText()
+    End Sub
+
+    Private Sub ButtonKilobytePaste_Click(sender As Object, e As EventArgs) Handles ButtonKilobytePaste.Click
+        MarkSource(TextBox2)
+        TextBox2.Text = Clipboard.GetText()
+    End Sub
+
+    Private Sub ButtonMegabytePaste_Click(sender As Object, e As EventArgs) Handles ButtonMegabytePaste.Click
+        MarkSource(TextBox3)
+        TextBox3.Text = Clipboard.GetText()
+    End Sub
+
+    Private Sub ButtonGigabytePaste_Click(sender As Object, e As EventArgs) Handles ButtonGigabytePaste.Click
+        MarkSource(TextBox4)
+        TextBox4.Text = Clipboard.GetText()
+    End Sub
+
+    Private Sub ButtonTerabytePaste_Click(sender As Object, e As EventArgs) Handles ButtonTerabytePaste.Click
+        MarkSource(TextBox5)
+        TextBox5.Text = Clipboard.GetText()
+    End Sub
+
+    ''' <summary>
+    ''' A key typed in a box makes that box the source before its text changes.
+    ''' </summary>
+    Private Sub TextBox_KeyDown(sender As Object, e As KeyEventArgs) Handles TextBox1.KeyDown, TextBox2.KeyDown, TextBox3.KeyDown, TextBox4.KeyDown, TextBox5.KeyDown, TextBox6.KeyDown
+        MarkSource(sender)
+    End Sub
+
+    ''' <summary>
+    ''' Only the source box converts: the other five show its amount in their units, 1024 of each
+    ''' unit making one of the next, or are cleared when it holds no number.
+    ''' </summary>
+    Private Sub TextBox_TextChanged(sender As Object, e As EventArgs) Handles TextBox1.TextChanged, TextBox2.TextChanged, TextBox3.TextChanged, TextBox4.TextChanged, TextBox5.TextChanged, TextBox6.TextChanged
+        Dim boxes As TextBox() = {TextBox1, TextBox2, TextBox3, TextBox4, TextBox5, TextBox6}
+        Dim sources As Boolean() = {_byteSource, _kilobyteSource, _megabyteSource, _gigabyteSource, _terabyteSource, _petabyteSource}
+        Dim index As Integer = Array.IndexOf(boxes, sender)
+        If Not sources(index) Then Return
+        Dim value As Decimal
+        Dim isNumber As Boolean = Decimal.TryParse(boxes(index).Text, value)
+        For i As Integer = 0 To 5
+            Dim amount As Decimal = If(i < index, value * CLng(1024 ^ (index - i)), value / CLng(1024 ^ (i - index)))
+            If i <> index Then boxes(i).Text = If(isNumber, amount.ToString("0.############################"), "")
+        Next
+    End Sub
+
+    Private Sub ButtonByteCopy_Click(sender As Object, e As EventArgs) Handles ButtonByteCopy.Click
+        Clipboard.SetDataObject(TextBox1.Text)
+    End Sub
+
+    Private Sub ButtonKilobyteCopy_Click(sender As Object, e As EventArgs) Handles ButtonKilobyteCopy.Click
+        Clipboard.SetDataObject(TextBox2.Text)
+    End Sub
+
+    Private Sub ButtonMegabyteCopy_Click(sender As Object, e As EventArgs) Handles ButtonMegabyteCopy.Click
+        Clipboard.SetDataObject(TextBox3.Text)
+    End Sub
+
+    Private Sub ButtonGigabyteCopy_Click(sender As Object, e As EventArgs) Handles ButtonGigabyteCopy.Click
+        Clipboard.SetDataObject(TextBox4.Text)
+    End Sub
+
+    Private Sub ButtonTerabyteCopy_Click(sender As Object, e As EventArgs) Handles ButtonTerabyteCopy.Click
+        Clipboard.SetDataObject(TextBox5.Text)
+    End Sub
+
+    Private Sub ButtonPetabyteCopy_Click(sender As Object, e As EventArgs) Handles ButtonPetabyteCopy.Click
+        Clipboard.SetDataObject(TextBox6.Text)
+    End Sub
+
+    ''' <summary>
     ''' MouseEnter and MouseHover both swap the picture for its button, so either event shows it.
     ''' </summary>
     Private Sub PictureBoxUpdate_MouseEnter(sender As Object, e As EventArgs) Handles PictureBoxUpdate.MouseEnter
