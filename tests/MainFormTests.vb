@@ -33,6 +33,22 @@ Public Class MainFormTests
         Return text
     End Function
 
+    ' A stand-in update server on loopback: the manifest, and the setup unless it is Nothing (404).
+    Private Shared Function Serve(manifest As String, Optional setup As String = "setup") As HttpListener
+        Dim listener As New HttpListener()
+        listener.Prefixes.Add("http://127.0.0.1:8766/")
+        listener.Start()
+        Threading.Tasks.Task.Run(Sub()
+                                     While listener.IsListening
+                                         Dim context As HttpListenerContext = listener.GetContext()
+                                         Dim body As String = If(context.Request.Url.AbsolutePath = "/manifest.txt", manifest, setup)
+                                         If body Is Nothing Then context.Response.StatusCode = 404 Else context.Response.OutputStream.Write(Encoding.UTF8.GetBytes(body), 0, body.Length)
+                                         context.Response.Close()
+                                     End While
+                                 End Sub)
+        Return listener
+    End Function
+
     Private Sub WaitFor(worker As ComponentModel.BackgroundWorker)
         While worker.IsBusy
             Application.DoEvents()
@@ -80,5 +96,44 @@ Public Class MainFormTests
         Raise(form.ButtonMegabyteCopy, "OnClick")
         Assert.Equal("7", Clipboard.GetText())
         Assert.Equal("", form.TextBox1.Text)
+    End Sub
+
+    <Theory>
+    <InlineData("<product>App</product><version>2.0.0</version>", "NewUpdateAvailable")>
+    <InlineData("<product>App</product><version>1.0.0</version>", "NoUpdateAvailable")>
+    <InlineData("<product>App</product><version>0.9.0</version>", "NoUpdateAvailable")>
+    <InlineData("<product>Other</product><version>2.0.0</version>", "UpdateServerUnavailableString")>
+    <InlineData(Nothing, "UpdateServerUnavailableString")>
+    Public Sub UpdateButtonComparesTheManifestWithTheRunningVersion(manifest As String, message As String)
+        Using If(manifest Is Nothing, Nothing, Serve(manifest))
+            Assert.Equal(App.My.Resources.ResourceManager.GetString(message), Answer(Sub() Raise(form.ButtonUpdate, "OnClick"), DialogResult.No))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub YesDownloadsTheSetupIntoTheUpdateFolder()
+        Dim setup As String = IO.Path.Combine(App.Support.AppPaths._appDataPathsJoined, "Setup.exe")
+        IO.File.Delete(setup)
+        RemoveHandler form.BackgroundWorkerUpdate.RunWorkerCompleted, [Delegate].CreateDelegate(GetType(ComponentModel.RunWorkerCompletedEventHandler), form, "BackgroundWorkerUpdate_RunWorkerCompleted")
+        Using Serve("<product>App</product><version>2.0.0</version>")
+            Answer(Sub() Raise(form.ButtonUpdate, "OnClick"), DialogResult.Yes)
+            WaitFor(form.BackgroundWorkerUpdate)
+        End Using
+        Assert.Equal("setup", IO.File.ReadAllText(setup))
+    End Sub
+
+    <Fact>
+    Public Sub AFailedDownloadSaysTheServerIsUnavailable()
+        Using Serve("<product>App</product><version>2.0.0</version>", Nothing)
+            Answer(Sub() Raise(form.ButtonUpdate, "OnClick"), DialogResult.Yes)
+            Assert.Equal(App.My.Resources.UpdateServerUnavailableString, Answer(Sub() Return))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub StartAsksAboutANewerVersion()
+        Using Serve("<product>App</product><version>2.0.0</version>")
+            Assert.Equal(App.My.Resources.NewUpdateAvailable, Answer(AddressOf form.Show, DialogResult.No))
+        End Using
     End Sub
 End Class

@@ -24,13 +24,13 @@ Namespace Support
         End Class
 
         Friend Class Constants
-            Public Shared ReadOnly _companyFolder As String
-            Public Shared ReadOnly _productFolder As String
+            Public Shared ReadOnly _companyFolder As String = "App"
+            Public Shared ReadOnly _productFolder As String = "App"
             Public Shared ReadOnly _releaseTag As String
             Public Shared ReadOnly _channelName As String
             Public Shared ReadOnly _buildDate As DateTime
-            Public Shared ReadOnly _updateFolder As String
-            Public Shared ReadOnly _manifestFile As String
+            Public Shared ReadOnly _updateFolder As String = "Update"
+            Public Shared ReadOnly _manifestFile As String = "manifest.txt"
             Public Shared ReadOnly _settingsFile As String
         End Class
 

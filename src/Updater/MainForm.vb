@@ -36,7 +36,11 @@ Partial Class MainForm
         _isLoaded = True
     End Sub
 
+    ''' <summary>
+    ''' Checks for a newer version at start; only a newer version is told of.
+    ''' </summary>
     Private Sub MainForm_Shown(sender As Object, e As EventArgs)
+        BackgroundWorkerDownloadWebManifest.RunWorkerAsync()
     End Sub
 
     ''' <summary>
@@ -200,21 +204,47 @@ Partial Class MainForm
     ''' one.
     ''' </summary>
     Private Sub ButtonUpdate_Click(sender As Object, e As EventArgs) Handles ButtonUpdate.Click
+        LoadManifest()
+        If _manifestLoaded Then
+            ' Version compares each part as a number, so 1.10.0 is newer than 1.9.0.
+            Dim latest As New Version(_latestVersion)
+            Dim current As New Version(Application.ProductVersion)
+            If latest = current Then
+                MessageBox.Show(My.Resources.NoUpdateAvailable, "" & Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+            ElseIf latest > current Then
+                Dim result As DialogResult
+                result = MessageBox.Show(My.Resources.NewUpdateAvailable, "" & Application.ProductName, MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+                If result = DialogResult.Yes Then
+                    ' The download starts on the worker only after the user answers Yes.
+                    BackgroundWorkerUpdate.RunWorkerAsync()
+                End If
+            ElseIf latest < current Then
+                MessageBox.Show(My.Resources.NoUpdateAvailable, "" & Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+            End If
+        Else
+            MessageBox.Show(My.Resources.UpdateServerUnavailableString, "" & Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Downloads the online manifest and reads its fields.
+    ''' </summary>
+    Private Sub LoadManifest()
         Try
             Dim client As New WebClient()
             ' A Nothing proxy makes WebClient skip the system proxy settings.
             client.Proxy = Nothing
             client.Encoding = Encoding.UTF8
             Dim manifest As String = client.DownloadString("" & Helpers.ResolveFileName(AppPaths.Constants._manifestFile))
-            Dim productMatch As Match = Regex.Match(manifest, "")
-            Dim versionMatch As Match = Regex.Match(manifest, "")
+            Dim productMatch As Match = Regex.Match(manifest, "<product>(.*?)</product>")
+            Dim versionMatch As Match = Regex.Match(manifest, "<version>(.*?)</version>")
             Dim dateMatch As Match = Regex.Match(manifest, "")
             Dim notesMatch As Match = Regex.Match(manifest, "" & My.Resources.CultureInfo & "")
             Dim changelogMatch As Match = Regex.Match(manifest, "")
             If productMatch.Success Then
                 ' The manifest counts as loaded only when its product field matches. Missing
                 ' optional fields become blank.
-                If Helpers.CleanValue(productMatch.Groups(1).Value) = "" Then
+                If Helpers.CleanValue(productMatch.Groups(1).Value) = Application.ProductName Then
                     If versionMatch.Success Then
                         _latestVersion = Helpers.CleanValue(versionMatch.Groups(1).Value)
                     Else
@@ -249,24 +279,40 @@ Partial Class MainForm
         Catch ex As Exception
             _manifestLoaded = False
         End Try
-        If _manifestLoaded Then
-            ' Version compares each part as a number, so 1.10.0 is newer than 1.9.0.
-            Dim latest As New Version(_latestVersion)
-            Dim current As New Version(Application.ProductVersion)
-            If latest = current Then
-                MessageBox.Show(My.Resources.NoUpdateAvailable, "" & Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
-            ElseIf latest > current Then
-                Dim result As DialogResult
-                result = MessageBox.Show(My.Resources.NewUpdateAvailable, "" & Application.ProductName, MessageBoxButtons.YesNo, MessageBoxIcon.Question)
-                If result = DialogResult.Yes Then
-                    ' The download starts on the worker only after the user answers Yes.
-                    BackgroundWorkerUpdate.RunWorkerAsync()
-                End If
-            ElseIf latest < current Then
-                MessageBox.Show(My.Resources.NoUpdateAvailable, "" & Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+    End Sub
+
+    Private Sub BackgroundWorkerDownloadWebManifest_DoWork(sender As Object, e As ComponentModel.DoWorkEventArgs) Handles BackgroundWorkerDownloadWebManifest.DoWork
+        LoadManifest()
+    End Sub
+
+    Private Sub BackgroundWorkerDownloadWebManifest_RunWorkerCompleted(sender As Object, e As ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorkerDownloadWebManifest.RunWorkerCompleted
+        If _manifestLoaded AndAlso New Version(_latestVersion) > New Version(Application.ProductVersion) Then
+            If MessageBox.Show(My.Resources.NewUpdateAvailable, Application.ProductName, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
+                BackgroundWorkerUpdate.RunWorkerAsync()
             End If
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Downloads the new version's setup into the update folder.
+    ''' </summary>
+    Private Sub BackgroundWorkerUpdate_DoWork(sender As Object, e As ComponentModel.DoWorkEventArgs) Handles BackgroundWorkerUpdate.DoWork
+        IO.Directory.CreateDirectory(AppPaths._appDataPathsJoined)
+        e.Result = IO.Path.Combine(AppPaths._appDataPathsJoined, "Setup.exe")
+        Dim client As New WebClient()
+        client.Proxy = Nothing
+        client.DownloadFile(Helpers.ResolveFileName("Setup.exe"), e.Result)
+    End Sub
+
+    ''' <summary>
+    ''' Starts the downloaded setup and closes the program, or tells that the download failed.
+    ''' </summary>
+    Private Sub BackgroundWorkerUpdate_RunWorkerCompleted(sender As Object, e As ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorkerUpdate.RunWorkerCompleted
+        If e.Error Is Nothing Then
+            Process.Start(e.Result)
+            Close()
         Else
-            MessageBox.Show(My.Resources.UpdateServerUnavailableString, "" & Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            MessageBox.Show(My.Resources.UpdateServerUnavailableString, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End If
     End Sub
 
