@@ -103,6 +103,7 @@ Public Class MainFormTests
     <InlineData("<product>App</product><version>1.0.0</version>", "NoUpdateAvailable")>
     <InlineData("<product>App</product><version>0.9.0</version>", "NoUpdateAvailable")>
     <InlineData("<product>Other</product><version>2.0.0</version>", "UpdateServerUnavailableString")>
+    <InlineData("<product>App</product>", "UpdateServerUnavailableString")>
     <InlineData(Nothing, "UpdateServerUnavailableString")>
     Public Sub UpdateButtonComparesTheManifestWithTheRunningVersion(manifest As String, message As String)
         Using If(manifest Is Nothing, Nothing, Serve(manifest))
@@ -111,12 +112,17 @@ Public Class MainFormTests
     End Sub
 
     <Fact>
-    Public Sub YesDownloadsTheSetupIntoTheUpdateFolder()
+    Public Sub YesDownloadsTheSetupIntoTheUpdateFolderOnceEvenWhenAskedAgain()
         Dim setup As String = IO.Path.Combine(App.Support.AppPaths._appDataPathsJoined, "Setup.exe")
         IO.File.Delete(setup)
+        Dim downloading As New Threading.ManualResetEvent(False)
+        AddHandler form.BackgroundWorkerUpdate.DoWork, Sub() downloading.WaitOne()
         RemoveHandler form.BackgroundWorkerUpdate.RunWorkerCompleted, [Delegate].CreateDelegate(GetType(ComponentModel.RunWorkerCompletedEventHandler), form, "BackgroundWorkerUpdate_RunWorkerCompleted")
         Using Serve("<product>App</product><version>2.0.0</version>")
             Answer(Sub() Raise(form.ButtonUpdate, "OnClick"), DialogResult.Yes)
+            Answer(AddressOf form.Show, DialogResult.Yes)
+            Answer(Sub() Raise(form.ButtonUpdate, "OnClick"), DialogResult.Yes)
+            downloading.Set()
             WaitFor(form.BackgroundWorkerUpdate)
         End Using
         Assert.Equal("setup", IO.File.ReadAllText(setup))

@@ -214,7 +214,7 @@ Partial Class MainForm
             ElseIf latest > current Then
                 Dim result As DialogResult
                 result = MessageBox.Show(My.Resources.NewUpdateAvailable, "" & Application.ProductName, MessageBoxButtons.YesNo, MessageBoxIcon.Question)
-                If result = DialogResult.Yes Then
+                If result = DialogResult.Yes AndAlso Not BackgroundWorkerUpdate.IsBusy Then
                     ' The download starts on the worker only after the user answers Yes.
                     BackgroundWorkerUpdate.RunWorkerAsync()
                 End If
@@ -231,19 +231,21 @@ Partial Class MainForm
     ''' </summary>
     Private Sub LoadManifest()
         Try
-            Dim client As New WebClient()
-            ' A Nothing proxy makes WebClient skip the system proxy settings.
-            client.Proxy = Nothing
-            client.Encoding = Encoding.UTF8
-            Dim manifest As String = client.DownloadString("" & Helpers.ResolveFileName(AppPaths.Constants._manifestFile))
+            Dim manifest As String
+            Using client As New WebClient()
+                ' A Nothing proxy makes WebClient skip the system proxy settings.
+                client.Proxy = Nothing
+                client.Encoding = Encoding.UTF8
+                manifest = client.DownloadString("" & Helpers.ResolveFileName(AppPaths.Constants._manifestFile))
+            End Using
             Dim productMatch As Match = Regex.Match(manifest, "<product>(.*?)</product>")
             Dim versionMatch As Match = Regex.Match(manifest, "<version>(.*?)</version>")
             Dim dateMatch As Match = Regex.Match(manifest, "")
             Dim notesMatch As Match = Regex.Match(manifest, "" & My.Resources.CultureInfo & "")
             Dim changelogMatch As Match = Regex.Match(manifest, "")
             If productMatch.Success Then
-                ' The manifest counts as loaded only when its product field matches. Missing
-                ' optional fields become blank.
+                ' The manifest counts as loaded only when its product field matches and it names a
+                ' version. Missing optional fields become blank.
                 If Helpers.CleanValue(productMatch.Groups(1).Value) = Application.ProductName Then
                     If versionMatch.Success Then
                         _latestVersion = Helpers.CleanValue(versionMatch.Groups(1).Value)
@@ -269,7 +271,7 @@ Partial Class MainForm
                     Else
                         _changelog = ""
                     End If
-                    _manifestLoaded = True
+                    _manifestLoaded = _latestVersion <> ""
                 Else
                     _manifestLoaded = False
                 End If
@@ -287,7 +289,7 @@ Partial Class MainForm
 
     Private Sub BackgroundWorkerDownloadWebManifest_RunWorkerCompleted(sender As Object, e As ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorkerDownloadWebManifest.RunWorkerCompleted
         If _manifestLoaded AndAlso New Version(_latestVersion) > New Version(Application.ProductVersion) Then
-            If MessageBox.Show(My.Resources.NewUpdateAvailable, Application.ProductName, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
+            If MessageBox.Show(My.Resources.NewUpdateAvailable, Application.ProductName, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes AndAlso Not BackgroundWorkerUpdate.IsBusy Then
                 BackgroundWorkerUpdate.RunWorkerAsync()
             End If
         End If
@@ -299,9 +301,10 @@ Partial Class MainForm
     Private Sub BackgroundWorkerUpdate_DoWork(sender As Object, e As ComponentModel.DoWorkEventArgs) Handles BackgroundWorkerUpdate.DoWork
         IO.Directory.CreateDirectory(AppPaths._appDataPathsJoined)
         e.Result = IO.Path.Combine(AppPaths._appDataPathsJoined, "Setup.exe")
-        Dim client As New WebClient()
-        client.Proxy = Nothing
-        client.DownloadFile(Helpers.ResolveFileName("Setup.exe"), e.Result)
+        Using client As New WebClient()
+            client.Proxy = Nothing
+            client.DownloadFile(Helpers.ResolveFileName("Setup.exe"), e.Result)
+        End Using
     End Sub
 
     ''' <summary>
