@@ -212,9 +212,7 @@ Partial Class MainForm
             If latest = current Then
                 MessageBox.Show(My.Resources.NoUpdateAvailable, "" & Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
             ElseIf latest > current Then
-                Dim result As DialogResult
-                result = MessageBox.Show(My.Resources.NewUpdateAvailable, "" & Application.ProductName, MessageBoxButtons.YesNo, MessageBoxIcon.Question)
-                If result = DialogResult.Yes AndAlso Not BackgroundWorkerUpdate.IsBusy Then
+                If MessageBox.Show(My.Resources.NewUpdateAvailable, "" & Application.ProductName, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes AndAlso Not BackgroundWorkerUpdate.IsBusy Then
                     ' The download starts on the worker only after the user answers Yes.
                     BackgroundWorkerUpdate.RunWorkerAsync()
                 End If
