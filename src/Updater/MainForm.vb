@@ -6,16 +6,16 @@ Imports App.Support
 Namespace Updater
 Partial Class MainForm
 
-    ''' <summary>
-    ''' Only one of these source flags is set at a time. It records which unit box holds the value
-    ''' the user entered.
-    ''' </summary>
     Private _isLoaded As Boolean = False
     Private _manifestLoaded As Boolean = False
     Private _latestVersion As String
     Private _latestDate As String
     Private _latestNotes As String
     Private _changelog As String
+    ''' <summary>
+    ''' Only one of these source flags is set at a time. It records which unit box holds the value
+    ''' the user entered.
+    ''' </summary>
     Private _byteSource As Boolean = False
     Private _kilobyteSource As Boolean = False
     Private _megabyteSource As Boolean = False
